@@ -418,7 +418,7 @@ Public Class frmCalculator
         End If
     End Sub
     Private Sub ButtonOClick(ByVal sender As Object, ByVal e As System.EventArgs) Handles ButtonPW.Click, ButtonXR.Click, ButtonAdd.Click, ButtonSubtract.Click, _
-    ButtonDivide.Click, ButtonMultiply.Click, ButtonPI.Click
+    ButtonDivide.Click, ButtonMultiply.Click
 
         Dim btnTemp As Button
         Dim tmpFunctionIndex As Byte
