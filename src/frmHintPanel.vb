@@ -31,7 +31,7 @@ Public Class frmHintPanel
             Case "^"
                 HintText.Text = "Raises the displayed number (x) to the power of the next number (y)."
             Case "Y"
-                HintText.Text = "Takes the root of degree x, the displayed number, of the next number (y). For example, 3 x√y 8 = shows 2."
+                HintText.Text = "Takes the x-th root of the next number (y), where x is the displayed number. For example, 3 x√y 8 = shows 2."
             Case "ENTER"
                 HintText.Text = "Performs the pending operation. Pressed again, it repeats the last operation."
             Case "@"
@@ -58,6 +58,13 @@ Public Class frmHintPanel
                 Exit Sub
         End Select
         HintText.Text &= vbCrLf & vbCrLf & "Keyboard equivalent = " & ButtonID
+    End Sub
+
+    ''' <summary>
+    ''' Takes the focus, as the panel closes when it loses it.
+    ''' </summary>
+    Private Sub frmHintPanel_Shown(ByVal sender As Object, ByVal e As System.EventArgs) Handles MyBase.Shown
+        Me.Activate()
     End Sub
 
     ''' <summary>
