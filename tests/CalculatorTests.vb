@@ -104,8 +104,7 @@ Public Class CalculatorTests
         Raise(Target, "OnMouseUp", New MouseEventArgs(MouseButtons.Right, 1, 2, 2, 0))
         Calc.mnuWhatsThis.PerformClick()
         Dim Hint As frmHintPanel = Application.OpenForms("frmHintPanel")
-        ' Another window taking the focus closes the panel.
-        Calc.Activate()
+        ' The panel closes when it loses the focus, which needs a window manager to move.
         Hint.Close()
         Return Hint.HintText.Text
     End Function
