@@ -215,7 +215,6 @@ Public Class CalculatorTests
     <Fact>
     Public Sub CopiesTheRawValueAndPastesWithASuffix()
         Click(Calc.Button1, Calc.Button2, Calc.Button3, Calc.Button4)
-        Calc.mnuGroupItems.PerformClick()
         Calc.mnuCopy.PerformClick()
         Assert.Equal("1234", Clipboard.GetText())
         Clipboard.SetText(" 12.5:m ")
@@ -234,6 +233,7 @@ Public Class CalculatorTests
     <Fact>
     Public Sub ViewMenuGroupsDigitsAndTogglesThemes()
         Click(Calc.Button1, Calc.Button2, Calc.Button3, Calc.Button4, Calc.Button5, Calc.Button6, Calc.Button7)
+        Calc.mnuGroupItems.Checked = False
         Calc.mnuGroupItems.PerformClick()
         Assert.True(Calc.GroupedTextPanel.Visible)
         Assert.False(Calc.NormalTextPanel.Visible)
@@ -324,7 +324,7 @@ Public Class CalculatorTests
 
     <Fact>
     Public Sub InvalidInputLocksUntilClearEntry()
-        Click(Calc.Button4, Calc.ButtonSgn, Calc.ButtonSR)
+        Click(Calc.ButtonMC, Calc.Button4, Calc.ButtonSgn, Calc.ButtonSR)
         Assert.Equal("Invalid input for function.", Display)
         Click(Calc.ButtonCE, Calc.ButtonDec, Calc.Button5, Calc.ButtonLog)
         Assert.Equal("Invalid input for function.", Display)
