@@ -72,6 +72,14 @@ Public Class CalculatorTests
         Next
     End Sub
 
+    ''' <summary>
+    ''' Puts the text on the clipboard and chooses Edit > Paste.
+    ''' </summary>
+    Private Sub Paste(ByVal Text As String)
+        Clipboard.SetText(Text)
+        Calc.mnuPaste.PerformClick()
+    End Sub
+
     Private Shared Sub Raise(ByVal Target As Control, ByVal OnEvent As String, ByVal Args As EventArgs)
         GetType(Control).GetMethod(OnEvent, BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(Target, {Args})
     End Sub
@@ -217,14 +225,11 @@ Public Class CalculatorTests
         Click(Calc.Button1, Calc.Button2, Calc.Button3, Calc.Button4)
         Calc.mnuCopy.PerformClick()
         Assert.Equal("1234", Clipboard.GetText())
-        Clipboard.SetText(" 12.5:m ")
-        Calc.mnuPaste.PerformClick()
+        Paste(" 12.5:m ")
         Assert.Equal("12.5", Calc.TextPanel.Text)
         Assert.Equal("M", Calc.MemoryState.Text)
-        Clipboard.SetText("2.5:P")
-        Calc.mnuPaste.PerformClick()
-        Clipboard.SetText("1:C")
-        Calc.mnuPaste.PerformClick()
+        Paste("2.5:P")
+        Paste("1:C")
         Assert.Equal("", Calc.MemoryState.Text)
         Calc.ButtonMR.PerformClick()
         Assert.Equal("0", Calc.TextPanel.Text)
@@ -347,20 +352,16 @@ Public Class CalculatorTests
     <Fact>
     Public Sub PasteRefusesNegativesAndClearsOrRecallsBySuffix()
         Click(Calc.Button8, Calc.ButtonMS)
-        Clipboard.SetText("-3:m")
-        Calc.mnuPaste.PerformClick()
+        Paste("-3:m")
         Assert.Equal("8", Calc.TextPanel.Text)
         Assert.Equal("8", HiveAction("HKCU", SettingsKey).GetValue("CalcMemory"))
-        Clipboard.SetText("abc")
-        Calc.mnuPaste.PerformClick()
+        Paste("abc")
         Assert.Equal("0", Calc.TextPanel.Text)
         Click(Calc.Button9, Calc.ButtonDivide, Calc.Button0, Calc.ButtonAns)
-        Clipboard.SetText("6:q")
-        Calc.mnuPaste.PerformClick()
+        Paste("6:q")
         Click(Calc.ButtonAdd, Calc.Button1, Calc.ButtonAns)
         Assert.Equal("7.", Display)
-        Clipboard.SetText("5:R")
-        Calc.mnuPaste.PerformClick()
+        Paste("5:R")
         Assert.Equal("8", Calc.TextPanel.Text)
     End Sub
 
