@@ -459,7 +459,7 @@ Public Class frmCalculator
             OperandOne = TextPanel.Text
             OperandTwo = Nothing
             ' x√y uses x as the root degree, and a degree of 0 would divide by zero in IntXroot.
-            If CDec(OperandOne) = 0 And tmpFunctionIndex = 4 Then
+            If CDbl(OperandOne) = 0 And tmpFunctionIndex = 4 Then
                 LockCalculator = True
                 TextPanel.Text = "Invalid input for function."
                 Exit Sub

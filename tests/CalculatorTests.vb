@@ -171,6 +171,11 @@ Public Class CalculatorTests
         Type("^")
         Press(Keys.D1, Keys.D0, Keys.Enter)
         Assert.Equal("1024.", Display)
+        ' A left operand beyond Decimal range falls back to Double.
+        Press(Keys.Escape)
+        Paste("1E+30")
+        Click(Calc.ButtonAdd, Calc.Button1, Calc.ButtonAns)
+        Assert.Equal("1E+30", Display)
     End Sub
 
     <Fact>
