@@ -102,6 +102,9 @@ Public Class frmCalculator
         Dim sSpecialFlag As String
         sClipboardText = Clipboard.GetText.Trim.ToUpper
         Application.DoEvents()
+        If AnsButtonPressed Then
+            FunctionOp = Nothing
+        End If
         ' Later digits are appended to the pasted value rather than replacing it.
         StartNewOperand = False
         ' Strings.Right returns the whole text when it is shorter than two characters, so such
@@ -397,6 +400,11 @@ Public Class frmCalculator
             Beep()
             Exit Sub
         End If
+        ' A number begun after "=" starts a new calculation, so the finished one's operator is
+        ' dropped.
+        If AnsButtonPressed Then
+            FunctionOp = Nothing
+        End If
         AnsButtonPressed = False
         If StartNewOperand Then
             TextPanel.Text = btnTemp.Text
@@ -511,6 +519,9 @@ Public Class frmCalculator
         If LockCalculator Then
             Beep()
             Exit Sub
+        End If
+        If AnsButtonPressed Then
+            FunctionOp = Nothing
         End If
         If StartNewOperand Then
             ' A point typed at the start of a new operand gives "0.".

@@ -312,6 +312,14 @@ Public Class CalculatorTests
         Assert.Equal("20.", Display)
         Click(Calc.ButtonC, Calc.Button2, Calc.ButtonAdd, Calc.Button3, Calc.ButtonAns, Calc.ButtonAns)
         Assert.Equal("8.", Display)
+        ' A number begun after "=" starts a new calculation.
+        Click(Calc.Button4, Calc.ButtonAdd, Calc.Button1, Calc.ButtonAns)
+        Assert.Equal("5.", Display)
+        Click(Calc.ButtonDec, Calc.Button5, Calc.ButtonAdd, Calc.Button1, Calc.ButtonAns)
+        Assert.Equal("1.5", Display)
+        Paste("6")
+        Click(Calc.ButtonAdd, Calc.Button1, Calc.ButtonAns)
+        Assert.Equal("7.", Display)
     End Sub
 
     <Fact>
