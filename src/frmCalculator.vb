@@ -79,8 +79,10 @@ Public Class frmCalculator
     ''' change.
     ''' </summary>
     Private Sub MDIXtreme_FormClosing(ByVal sender As Object, ByVal e As System.Windows.Forms.FormClosingEventArgs) Handles MyBase.FormClosing
-        HiveAction("HKCU", "Software\Welvitec\CSCalc\1.0").SetValue("Top", Me.Top)
-        HiveAction("HKCU", "Software\Welvitec\CSCalc\1.0").SetValue("Left", Me.Left)
+        ' A minimized window stands off screen, so the place it had before minimizing is saved.
+        Dim SavedBounds As Rectangle = If(Me.WindowState = FormWindowState.Minimized, Me.RestoreBounds, Me.Bounds)
+        HiveAction("HKCU", "Software\Welvitec\CSCalc\1.0").SetValue("Top", SavedBounds.Top)
+        HiveAction("HKCU", "Software\Welvitec\CSCalc\1.0").SetValue("Left", SavedBounds.Left)
     End Sub
 
 #Region " MENU ITEM HANDLERS "
@@ -231,7 +233,7 @@ Public Class frmCalculator
                     End Select
                 End If
             Case Else
-                If e.Modifiers <> Keys.Alt Or e.Modifiers <> Keys.Control Then
+                If e.Modifiers <> Keys.Alt And e.Modifiers <> Keys.Control Then
                     Select Case e.KeyCode
                         Case Keys.F9
                             ButtonSgnClick(ButtonSgn, e)
@@ -416,7 +418,8 @@ Public Class frmCalculator
                 Exit Sub
             End If
             OperandTwo = "0"
-            ' The text is compared numerically against 0, so 0 followed by 7 gives 7, not 07.
+            ' Case 0 is compared as the text "0", so 0 followed by 7 gives 7, not 07, while "0."
+            ' followed by 5 gives 0.5.
             Select Case TextPanel.Text
                 Case 0
                     TextPanel.Text = btnTemp.Text
