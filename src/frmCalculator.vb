@@ -78,7 +78,7 @@ Public Class frmCalculator
     ''' Only the position is saved here. Memory and view options are saved at the moment they
     ''' change.
     ''' </summary>
-    Private Sub MDIXtreme_FormClosing(ByVal sender As Object, ByVal e As System.Windows.Forms.FormClosingEventArgs) Handles MyBase.FormClosing
+    Private Sub frmCalculator_FormClosing(ByVal sender As Object, ByVal e As System.Windows.Forms.FormClosingEventArgs) Handles MyBase.FormClosing
         ' A minimized window stands off screen, so the place it had before minimizing is saved.
         Dim SavedBounds As Rectangle = If(Me.WindowState = FormWindowState.Minimized, Me.RestoreBounds, Me.Bounds)
         HiveAction("HKCU", "Software\Welvitec\CSCalc\1.0").SetValue("Top", SavedBounds.Top)
