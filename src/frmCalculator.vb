@@ -679,7 +679,7 @@ Public Class frmCalculator
                     TextPanel.Text = "Invalid input for function."
                 End Try
             Case "pi"
-                TextPanel.Text = 3.141592653589793
+                TextPanel.Text = Math.PI
                 StartNewOperand = True
             Case "1/x"
                 TextPanel.Text = NewResponse("1", TextPanel.Text, "/")
