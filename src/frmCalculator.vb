@@ -373,7 +373,7 @@ Public Class frmCalculator
             'THIS BLOCK DETERMINES WHAT CONTEXT MENU DOES:
             InputButton = sender
             ButtonID = InputButton.Tag
-            ContextMenuItems.Show(CType(InputButton, Control), ButtonPanel.Left, InputButton.Height)
+            ContextMenuItems.Show(InputButton, ButtonPanel.Left, InputButton.Height)
             '#####################################################################
         End If
     End Sub
@@ -386,7 +386,7 @@ Public Class frmCalculator
         If e.Button = Windows.Forms.MouseButtons.Right Then
             ' Same value as MemoryState's designer Tag.
             ButtonID = "MD"
-            ContextMenuItems.Show(CType(MemoryState, Control), ButtonMC.Left, ButtonCE.Height)
+            ContextMenuItems.Show(MemoryState, ButtonMC.Left, ButtonCE.Height)
         End If
 
     End Sub
@@ -433,7 +433,6 @@ Public Class frmCalculator
 
         Dim btnTemp As Button
         Dim tmpFunctionIndex As Byte
-        Dim tmpFunctionString As String = Nothing
         Dim tmpFunctionOp As Char = Nothing
         btnTemp = sender
         tmpFunctionIndex = 0
@@ -651,7 +650,6 @@ Public Class frmCalculator
     ButtonPI.Click, ButtonLog.Click
 
         Dim btnTemp As Button
-        Dim ShowError As String = Nothing
         btnTemp = sender
         If LockCalculator Then
             Beep()
