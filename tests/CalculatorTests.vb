@@ -117,7 +117,7 @@ Public Class CalculatorTests
         Return Hint.HintText.Text
     End Function
 
-#Region " One test a job "
+#Region " What a user does "
 
     <Fact>
     Public Sub StartReadsSettingsAndClosingSavesPosition()
@@ -290,7 +290,7 @@ Public Class CalculatorTests
 
 #End Region
 
-#Region " Rules the jobs rest on "
+#Region " The rules behind it "
 
     <Fact>
     Public Sub EntryKeepsTwentyEightDigitsAndDropsALeadingZero()
