@@ -694,7 +694,7 @@ Partial Class frmCalculator
         'ContextMenuItems
         '
         Me.ContextMenuItems.Items.AddRange(New System.Windows.Forms.ToolStripItem() {Me.mnuWhatsThis})
-        Me.ContextMenuItems.Name = "ContextMenus"
+        Me.ContextMenuItems.Name = "ContextMenuItems"
         Me.ContextMenuItems.Size = New System.Drawing.Size(146, 26)
         '
         'mnuWhatsThis
